@@ -86,6 +86,7 @@ Public Class clsUpdate
                     DictOK = True
                 End If
             Loop
+            sr.Close()
         Catch ex As Exception
             clsError.ShowError(ex)
         End Try
