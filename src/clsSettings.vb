@@ -36,6 +36,7 @@ Public Class clsSettings
     ' Load settings from HKCU
     Public Shared Sub Load()
         Try
+            UseLocalIP = CBool(RegKey.GetValue(cUseLocalIP, True))
             ' IP address either from registry or locak
             If UseLocalIP Then
                 IPAddress = GetIpAddress()
@@ -46,7 +47,6 @@ Public Class clsSettings
             End If
             PortNum = CInt(RegKey.GetValue(cPortNum, 41415))
             UseHTTPJolie = CBool(RegKey.GetValue(cUseHTTPJolie, True))
-            UseLocalIP = CBool(RegKey.GetValue(cUseLocalIP, True))
             ' These two flags are stored as the strings True or False rather than DWords, so the
             ' default is a string too.
             MinGroupsChecked = CBool(RegKey.GetValue(cMinGroupsChecked, "False"))

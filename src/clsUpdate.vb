@@ -74,19 +74,20 @@ Public Class clsUpdate
                 ' A failed download returns False without showing an error.
                 Return False
             End Try
-            Dim sr As New System.IO.StreamReader(dataStream)
-            Do While sr.Peek() >= 0
-                ' Split() breaks on whitespace; a line needs exactly one separator between name
-                ' and version, so doubled spaces make it skipped.
-                Dim row As String() = sr.ReadLine().Split()
-                If row.Count = 2 Then
-                    ' A repeated program name throws here, but rows already added still make the
-                    ' result True.
-                    dict.Add(row(0), row(1))
-                    DictOK = True
-                End If
-            Loop
-            sr.Close()
+            ' Closing the reader closes the response, also when a row throws
+            Using sr As New System.IO.StreamReader(dataStream)
+                Do While sr.Peek() >= 0
+                    ' Split() breaks on whitespace; a line needs exactly one separator between name
+                    ' and version, so doubled spaces make it skipped.
+                    Dim row As String() = sr.ReadLine().Split()
+                    If row.Count = 2 Then
+                        ' A repeated program name throws here, but rows already added still make the
+                        ' result True.
+                        dict.Add(row(0), row(1))
+                        DictOK = True
+                    End If
+                Loop
+            End Using
         Catch ex As Exception
             clsError.ShowError(ex)
         End Try

@@ -33,6 +33,14 @@ Public Class SettingsTests
         Assert.Equal(3, clsSettings.MinGroups)
         Assert.Equal(4, clsSettings.MinItems)
         Assert.Equal({"Lund", "Kiruna"}, clsSettings.SelectedLocalities)
+
+        ' A stored UseLocalIP takes the local address on the program's first Load
+        clsSettings.UseLocalIP = True
+        clsSettings.Save()
+        clsSettings.UseLocalIP = False
+        clsSettings.Load()
+        Assert.True(clsSettings.UseLocalIP)
+        Assert.NotEqual("192.0.2.7", clsSettings.IPAddress)
     End Sub
 
 End Class
