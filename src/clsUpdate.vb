@@ -25,12 +25,11 @@ Public Class clsUpdate
             If dict.Item(ProgName) = CurrentVersion Then
                 Return String.Empty
             End If
-            Dim newVersion As String = dict.Item(ProgName)
             ' Is new version really newer?
             If Not NewExists(ProgName, CurrentVersion) Then
                 Return String.Empty
             End If
-            Return newVersion
+            Return dict.Item(ProgName)
         Catch ex As Exception
             clsError.ShowError(ex)
             Return String.Empty
@@ -40,11 +39,11 @@ Public Class clsUpdate
     ' Check update based on assembly
     Public Shared Function CheckUpdate(assembly As System.Reflection.Assembly) As String
         ' Program name
-        Dim tmp() As String = assembly.FullName.Split(CChar(","))
-        Dim ProgName As String = tmp(0)
+        Dim strParts() As String = assembly.FullName.Split(CChar(","))
+        Dim ProgName As String = strParts(0)
         ' Program version
-        tmp = tmp(1).Split(CChar("="))(1).Split(CChar("."))
-        Dim Version As String = String.Join(".", tmp(0), tmp(1), tmp(2))
+        strParts = strParts(1).Split(CChar("="))(1).Split(CChar("."))
+        Dim Version As String = String.Join(".", strParts(0), strParts(1), strParts(2))
         Return CheckUpdate(ProgName, Version)
     End Function
 
@@ -53,7 +52,6 @@ Public Class clsUpdate
         Dim appVersion As Version = My.Application.Info.Version
         ' Only major, minor and build are used, as NewExists compares no more.
         Dim Ver As String = String.Format("{0}.{1}.{2}", appVersion.Major, appVersion.Minor, appVersion.Build)
-        appVersion = Nothing
         Return CheckUpdate(My.Application.Info.ProductName, Ver)
     End Function
 
