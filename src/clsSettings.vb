@@ -37,7 +37,7 @@ Public Class clsSettings
     Public Shared Sub Load()
         Try
             UseLocalIP = CBool(RegKey.GetValue(cUseLocalIP, True))
-            ' IP address either from registry or locak
+            ' IP address either from registry or local
             If UseLocalIP Then
                 IPAddress = GetIpAddress()
             Else
@@ -88,9 +88,9 @@ Public Class clsSettings
         Try
             ' The last address that is not IPv6 link-local wins, and it may be IPv4 or IPv6; the
             ' result is empty if there is none or the lookup fails.
-            For Each myipa_i As IPAddress In Dns.GetHostAddresses(Dns.GetHostName())
-                If Not myipa_i.IsIPv6LinkLocal Then
-                    GetIpAddress = myipa_i.ToString()
+            For Each ipa As IPAddress In Dns.GetHostAddresses(Dns.GetHostName())
+                If Not ipa.IsIPv6LinkLocal Then
+                    GetIpAddress = ipa.ToString()
                 End If
             Next
         Catch ex As Exception
